@@ -27,7 +27,7 @@ Module AutoUpdateModule
             End If
 
             'rename this application
-            My.Computer.FileSystem.RenameFile(sAppLowerCaseFullName, My.Computer.FileSystem.GetName(sOriginalAppFullName))
+            My.Computer.FileSystem.RenameFile(Application.ExecutablePath, My.Computer.FileSystem.GetName(sOriginalAppFullName))
 
             'offer to open the changelog
             If MsgBox("Application has been updated, view changelog?", MsgBoxStyle.YesNoCancel, "View changelog?") = MsgBoxResult.Yes Then
