@@ -52,6 +52,7 @@ Public Class UpdateJobTests
             Assert.NotEqual("", WindowId(Server & "fixwnd.html"))
         End Using
     End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         CleanUp()
     End Sub

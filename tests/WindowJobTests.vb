@@ -89,6 +89,7 @@ Public Class WindowJobTests
             Assert.Equal(reached, WindowAt(600, 420))
         End Using
     End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         CleanUp()
     End Sub
