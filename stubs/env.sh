@@ -7,7 +7,7 @@ gcc -shared -fPIC -Wall -o "$stubs/bin/libuser32.so" "$stubs/user32.c" -lX11 -lX
 ln -sf libuser32.so "$stubs/bin/libuser32.dll.so"
 ln -sf libuser32.so "$stubs/bin/libkernel32.dll.so"
 export LD_LIBRARY_PATH="$stubs/bin" FONTCONFIG_FILE="$stubs/fonts.conf" DISPLAY="${DISPLAY:-:99}"
-export http_proxy=http://127.0.0.1:8079 BROWSER="$stubs/browser"
+export http_proxy=http://127.0.0.1:8079 no_proxy=api.nuget.org BROWSER="$stubs/browser"
 if ! xdpyinfo >/dev/null 2>&1; then
     Xvfb "$DISPLAY" -screen 0 1024x768x24 >/dev/null 2>&1 &
     for i in 1 2 3 4 5 6 7 8 9 10; do sleep 0.5; xdpyinfo >/dev/null 2>&1 && break; done
