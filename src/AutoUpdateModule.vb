@@ -85,24 +85,25 @@ Module AutoUpdateModule
 
     Private Function VersionAisBiggerThanB(sVA As String, sVB As String)
         Try
-            Dim iVA, iVB As Integer
-            iVA = Integer.Parse(sVA.Replace(".", ""))
-            iVB = Integer.Parse(sVB.Replace(".", ""))
+            Dim iVA, iVB As Version
+            iVA = New Version(String.Join(".", (sVA & ".0.0.0").Split("."c), 0, 4))
+            iVB = New Version(String.Join(".", (sVB & ".0.0.0").Split("."c), 0, 4))
             If iVA > iVB Then
                 Return True
             Else
                 Return False
             End If
         Catch
-            Return False
+            Throw
         End Try
     End Function
     Private Function GetURL(ByVal sURL As String) As String
         Try
             Dim mRequest As WebRequest = WebRequest.Create(sURL)
             Dim mResponse As WebResponse = mRequest.GetResponse()
-            Dim mResponseStream As StreamReader = New StreamReader(mResponse.GetResponseStream())
-            Return mResponseStream.ReadToEnd
+            Using mResponseStream As StreamReader = New StreamReader(mResponse.GetResponseStream())
+                Return mResponseStream.ReadToEnd
+            End Using
         Catch
             Return Nothing
         End Try

@@ -72,7 +72,7 @@ Public Class Form1
             Try
                 AutoUpdate("http://autoupdate.vendor.example/fixwnd.dat")
             Catch ex As Exception
-
+                MsgBox("Update failed.", MsgBoxStyle.Information, "AutoUpdate")
             End Try
         End If
     End Sub

@@ -3,15 +3,11 @@ Public Class UpdateJobTests
     Implements IDisposable
     Private Const Server As String = "http://autoupdate.vendor.example/"
 
-    Public Sub New()
-        ' Each check leaves its response open, as the program does; more than two would wait for a connection.
-        Net.ServicePointManager.DefaultConnectionLimit = 10
-    End Sub
-
     <Theory>
     <InlineData("1.0.0", "No new version is available.")>
     <InlineData(Nothing, "An error occured during the update, please check your internet connection.")>
     <InlineData("9.9.9", "Update failed.")>
+    <InlineData("1.1", "Update failed.")>
     Public Sub UpdateAnswersWhatTheCheckfileAndDownloadGive(ByVal version As String, ByVal answer As String)
         File.Delete(Path.Combine(ServerFolder, "fixwnd.dat"))
         If version IsNot Nothing Then PutOnServer("fixwnd.dat", version & vbLf & Server & "missing.exe" & vbLf)
