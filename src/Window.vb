@@ -69,7 +69,7 @@ Module Window
         GetActiveWindowTitle$ = Replace(s$, Chr(0), "")
     End Function
     Public Function HideWindow(ByRef lHwnd As Integer, ByRef bVisible As Boolean)
-        HideWindow = ShowWindow(lHwnd, bVisible)
+        HideWindow = ShowWindow(lHwnd, If(bVisible, 5, 0)) 'SW_SHOW or SW_HIDE
     End Function
     Public Function CloseWindowByHwnd(ByRef lHwnd As Integer) As Integer
         Const WM_CLOSE = &H10
@@ -96,12 +96,13 @@ Module Window
 
             If InStr(cTitl, WinTitle) Then
                 lWndExStyle = GetWindowLong(hWndStart, GWL_STYLE) 'Get window style
-                If bIsDialogBox And WS_POPUPWINDOW = lWndExStyle Then
+                If bIsDialogBox And (lWndExStyle And WS_POPUPWINDOW) = WS_POPUPWINDOW Then
                     FindWindowFromTitleAndStyle = hWndStart
                     Exit Function
                 ElseIf bIsDialogBox Then
                 Else
                     FindWindowFromTitleAndStyle = hWndStart
+                    Exit Function
                 End If
             Else
                 FindWindowFromTitleAndStyle = 0
