@@ -33,7 +33,7 @@ Module Window
     Private Const WS_POPUP As Integer = &H80000000
     Private Const WS_CHILD As Integer = &H40000000
     Private Const WS_DLGFRAME As Integer = &H400000
-    Private Const WS_POPUPWINDOW As Boolean = True
+    Private Const WS_POPUPWINDOW As Integer = &H80880000
     Private Const WM_CLOSE As Integer = &H10
     Private Const GWL_STYLE As Short = (-16)
 
