@@ -84,18 +84,14 @@ Module AutoUpdateModule
     End Sub
 
     Private Function VersionAisBiggerThanB(sVA As String, sVB As String)
-        Try
-            Dim iVA, iVB As Version
-            iVA = New Version(String.Join(".", (sVA & ".0.0.0").Split("."c), 0, 4))
-            iVB = New Version(String.Join(".", (sVB & ".0.0.0").Split("."c), 0, 4))
-            If iVA > iVB Then
-                Return True
-            Else
-                Return False
-            End If
-        Catch
-            Throw
-        End Try
+        Dim vVA, vVB As Version
+        vVA = New Version(String.Join(".", (sVA & ".0.0.0").Split("."c), 0, 4))
+        vVB = New Version(String.Join(".", (sVB & ".0.0.0").Split("."c), 0, 4))
+        If vVA > vVB Then
+            Return True
+        Else
+            Return False
+        End If
     End Function
     Private Function GetURL(ByVal sURL As String) As String
         Try
