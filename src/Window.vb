@@ -80,7 +80,7 @@ Module Window
         Const WS_POPUPWINDOW = &H80880000
 
         Dim cTitl As String
-        Dim lWndExStyle As Integer
+        Dim lWndStyle As Integer
         Dim hWndStart As Integer
 
         hWndStart = frm.Handle.ToInt32
@@ -95,8 +95,8 @@ Module Window
             End If
 
             If InStr(cTitl, WinTitle) Then
-                lWndExStyle = GetWindowLong(hWndStart, GWL_STYLE) 'Get window style
-                If bIsDialogBox And (lWndExStyle And WS_POPUPWINDOW) = WS_POPUPWINDOW Then
+                lWndStyle = GetWindowLong(hWndStart, GWL_STYLE) 'Get window style
+                If bIsDialogBox And (lWndStyle And WS_POPUPWINDOW) = WS_POPUPWINDOW Then
                     FindWindowFromTitleAndStyle = hWndStart
                     Exit Function
                 ElseIf bIsDialogBox Then
