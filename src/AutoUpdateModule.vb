@@ -84,14 +84,18 @@ Module AutoUpdateModule
     End Sub
 
     Private Function VersionAisBiggerThanB(sVA As String, sVB As String)
-        Dim vVA, vVB As Version
-        vVA = New Version(String.Join(".", (sVA & ".0.0.0").Split("."c), 0, 4))
-        vVB = New Version(String.Join(".", (sVB & ".0.0.0").Split("."c), 0, 4))
-        If vVA > vVB Then
-            Return True
-        Else
-            Return False
-        End If
+        Try
+            Dim vVA, vVB As Version
+            vVA = New Version(String.Join(".", (sVA & ".0.0.0").Split("."c), 0, 4))
+            vVB = New Version(String.Join(".", (sVB & ".0.0.0").Split("."c), 0, 4))
+            If vVA > vVB Then
+                Return True
+            Else
+                Return False
+            End If
+        Catch
+            Throw
+        End Try
     End Function
     Private Function GetURL(ByVal sURL As String) As String
         Try
