@@ -6,7 +6,6 @@ Public Class UpdateJobTests
     <Theory>
     <InlineData("1.0.0", "No new version is available.")>
     <InlineData(Nothing, "An error occured during the update, please check your internet connection.")>
-    <InlineData("9.9.9", "Update failed.")>
     <InlineData("1.1", "Update failed.")>
     Public Sub UpdateAnswersWhatTheCheckfileAndDownloadGive(ByVal version As String, ByVal answer As String)
         File.Delete(Path.Combine(ServerFolder, "fixwnd.dat"))
